@@ -29,9 +29,9 @@ Public Class FileStructure
             Return Descargas.GetResultado
         End Get
     End Property
-    ReadOnly Property GetVersionInstalada(ByVal sistema As Sistema) As String
+    ReadOnly Property GetVersionInstalada(ByVal sistema As GestionSistema) As String
         Get
-            Dim RutaArchivo As String = sistema.PathSistema + "\" + CStr(sistema.TipoSistema)
+            Dim RutaArchivo As String = sistema.Path_Sistema + "\" + sistema.TipoSistema.ArchivoExe
             Return GetFileVersionInfo(RutaArchivo).ToString
         End Get
     End Property
