@@ -46,13 +46,13 @@ Public Class FileStructure
 
     Function Directorio(ByVal Archivo As String) As String
         Try
-            Dim paths() As String = Split(Archivo, "\")
+            Dim paths() As String = Split(Archivo, DirectorySeparatorChar)
             Dim max, i As Integer
             max = paths.Length
             i = 0
             Dim p As String = ""
             For i = 0 To max - 2
-                p = p + paths(i) + "\"
+                p = p + paths(i) + DirectorySeparatorChar
             Next
             p = Mid(p, 1, Len(p) - 1)
             Return p
@@ -62,13 +62,13 @@ Public Class FileStructure
     End Function
     Function DirectorioAnt(ByVal Archivo As String) As String
         Try
-            Dim paths() As String = Split(Archivo, "\")
+            Dim paths() As String = Split(Archivo, DirectorySeparatorChar)
             Dim max, i As Integer
             max = paths.Length
             i = 0
             Dim p As String = ""
             For i = 0 To max - 3
-                p = p + paths(i) + "\"
+                p = p + paths(i) + DirectorySeparatorChar
             Next
             p = Mid(p, 1, Len(p) - 1)
             Return p
@@ -83,7 +83,7 @@ Public Class FileStructure
         Dim ListadoArchivosPegar As New List(Of String)
         For Each Direccion As String In My.Computer.FileSystem.GetFiles(PathEntrada)
             Dim p_a As String = Directorio(Direccion)
-            Dim Cortado As String = Replace(Direccion, Directorio(Direccion) + "\", "")
+            Dim Cortado As String = Replace(Direccion, Directorio(Direccion) + DirectorySeparatorChar, "")
 
             ListadoArchivosCopiar.Add(Direccion)
             ListadoArchivosPegar.Add(PathSalida + "\" + Cortado)
@@ -137,7 +137,7 @@ Public Class FileStructure
         Dim infoArchivo As InfoArchivo
         For Each Direccion As String In My.Computer.FileSystem.GetFiles(path)
             Dim p_a As String = Directorio(Direccion)
-            Dim archivo As String = Replace(Direccion, p_a + "\", "")
+            Dim archivo As String = Replace(Direccion, p_a + DirectorySeparatorChar, "")
             Dim info As New IO.FileInfo(Direccion)
             Dim volumen As Long = info.Length
             infoArchivo = New InfoArchivo
@@ -160,7 +160,7 @@ Public Class FileStructure
         RaiseEvent Notificacion("Creando lista de archivo para la salida")
         For Each Direccion As String In My.Computer.FileSystem.GetFiles(PathSalida)
             Dim p_a As String = Directorio(Direccion)
-            Dim archivo As String = Replace(Direccion, p_a + "\", "")
+            Dim archivo As String = Replace(Direccion, p_a + DirectorySeparatorChar, "")
             Dim info As New System.IO.FileInfo(Direccion)
             Dim volumen As Long = info.Length
             infoArchivo = New InfoArchivo
