@@ -2,7 +2,8 @@ Namespace Global.CmDownloader
 
     ''' <summary>
     ''' Downloads WebDescarga into Folio\ArchivoDescarga without blocking the caller, and tells by its
-    ''' events how it goes.
+    ''' events how it goes. The file is written beside it as NAME.parcial and takes its place only once
+    ''' whole, so a failed download leaves the file that was there.
     ''' </summary>
     Public Class DaemonDownloader
 
@@ -21,6 +22,7 @@ Namespace Global.CmDownloader
         Public Folio As String
         Public WebDescarga As String
         Private Resultado As ResultadoDescarga = ResultadoDescarga.SinDescarga
+        Private Destino As String
         Private WithEvents Cliente As Net.WebClient
 
         ReadOnly Property GetResultado As ResultadoDescarga
@@ -30,8 +32,9 @@ Namespace Global.CmDownloader
         End Property
 
         Public Sub IniciarDescarga(ByVal id As Integer)
+            Destino = IO.Path.Combine(Folio, ArchivoDescarga)
             Cliente = New Net.WebClient
-            Cliente.DownloadFileAsync(New Uri(WebDescarga), IO.Path.Combine(Folio, ArchivoDescarga), id)
+            Cliente.DownloadFileAsync(New Uri(WebDescarga), Destino & ".parcial", id)
         End Sub
 
         Public Sub CancelarDescarga()
@@ -45,16 +48,16 @@ Namespace Global.CmDownloader
         End Sub
 
         Private Sub Cliente_DownloadFileCompleted(sender As Object, e As ComponentModel.AsyncCompletedEventArgs) Handles Cliente.DownloadFileCompleted
-            If e.Cancelled Then
-                Resultado = ResultadoDescarga.Cancelada
-            ElseIf e.Error IsNot Nothing Then
-                Resultado = ResultadoDescarga.Fallida
+            If e.Cancelled OrElse e.Error IsNot Nothing Then
+                IO.File.Delete(Destino & ".parcial")
+                Resultado = If(e.Cancelled, ResultadoDescarga.Cancelada, ResultadoDescarga.Fallida)
+                RaiseEvent ErrorDescarga(Me, e)
             Else
+                IO.File.Delete(Destino)
+                IO.File.Move(Destino & ".parcial", Destino)
                 Resultado = ResultadoDescarga.Finalizada
                 RaiseEvent finalizado(Me, EventArgs.Empty)
-                Exit Sub
             End If
-            RaiseEvent ErrorDescarga(Me, e)
         End Sub
 
     End Class
