@@ -10,6 +10,18 @@ Friend Module Ayudas
         Return carpeta
     End Function
 
+    ''' <summary>
+    ''' A build folder: a program, a library, a text and a settings file.
+    ''' </summary>
+    Function CarpetaDeVersion() As String
+        Dim entrada As String = CarpetaNueva()
+        IO.File.WriteAllText(IO.Path.Combine(entrada, "prog.exe"), New String("p"c, 500))
+        IO.File.WriteAllText(IO.Path.Combine(entrada, "lib.dll"), New String("l"c, 300))
+        IO.File.WriteAllText(IO.Path.Combine(entrada, "notas.txt"), "notas")
+        IO.File.WriteAllText(IO.Path.Combine(entrada, "config.ini"), "[x]")
+        Return entrada
+    End Function
+
     Function Esperar(condicion As Func(Of Boolean)) As Boolean
         Dim limite As Date = Now.AddSeconds(20)
         Do Until condicion() OrElse Now > limite
@@ -30,9 +42,9 @@ Friend Module Ayudas
         Sub New(carpeta As String)
             Dim puerto As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
             puerto.Start()
-            Url = "http://127.0.0.1:" & CType(puerto.LocalEndpoint, Net.IPEndPoint).Port & "/"
+            Url = "http://127.0.0.1:" & CType(puerto.LocalEndpoint, Net.IPEndPoint).Port
             puerto.Stop()
-            Oyente.Prefixes.Add(Url)
+            Oyente.Prefixes.Add(Url & "/")
             Oyente.Start()
             Threading.Tasks.Task.Run(Sub() Atender(carpeta))
         End Sub
