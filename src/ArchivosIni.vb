@@ -96,8 +96,8 @@ Public Class ArchivosIni
             Next
 
             ' The file is overwritten and closed before the program starts, so the program reads
-            ' the finished file. Any failure is swallowed, and if opening or writing fails, the
-            ' program is not started.
+            ' the finished file. If opening or writing fails, the file is closed, the program is
+            ' not started and the failure goes to the caller.
             Try
 
                 Free = FreeFile()
@@ -108,7 +108,8 @@ Public Class ArchivosIni
                 Process.Start(Arch)
 
             Catch ex As Exception
-
+                FileClose(Free)
+                Throw
             End Try
 
 

@@ -218,14 +218,17 @@ Public Class FileStructure
         'Archivo de cararcteristicas generales
         Dim nbarch As Integer = FreeFile() 'Archivo de Salida
         FileOpen(nbarch, salida + "\" + NombreSalida, OpenMode.Output, OpenAccess.Write)
-        Print(nbarch, "->" + vbTab & "|" & vbTab + version + vbTab + "|" + vbTab + RutaEncriptado + vbTab & "|" & vbTab & vbCrLf)
+        Try
+            Print(nbarch, "->" + vbTab & "|" & vbTab + version + vbTab + "|" + vbTab + RutaEncriptado + vbTab & "|" & vbTab & vbCrLf)
 
-        For Each archivo As InfoArchivo In listado
-            If archivo.nombre <> NombreSalida Then
-                Print(nbarch, ExportarAArchivo(archivo))
-            End If
-        Next
-        FileClose(nbarch)
+            For Each archivo As InfoArchivo In listado
+                If archivo.nombre <> NombreSalida Then
+                    Print(nbarch, ExportarAArchivo(archivo))
+                End If
+            Next
+        Finally
+            FileClose(nbarch)
+        End Try
         RaiseEvent Notificacion("Finalizado")
     End Sub
 
@@ -238,16 +241,19 @@ Public Class FileStructure
         Application.DoEvents()
         Dim nbarch As Integer = FreeFile() 'Archivo de Salida
         FileOpen(nbarch, salida + "\SisVersion.comnet", OpenMode.Output, OpenAccess.Write)
-        Print(nbarch, tipoSist + vbTab + version + vbCrLf)
+        Try
+            Print(nbarch, tipoSist + vbTab + version + vbCrLf)
 
 
-        For Each archivo As InfoArchivo In listado
-            If archivo.nombre <> "SisVersion.comnet" Then
-                Print(nbarch, ExportarAArchivo(archivo))
-            End If
+            For Each archivo As InfoArchivo In listado
+                If archivo.nombre <> "SisVersion.comnet" Then
+                    Print(nbarch, ExportarAArchivo(archivo))
+                End If
 
-        Next
-        FileClose(nbarch)
+            Next
+        Finally
+            FileClose(nbarch)
+        End Try
         RaiseEvent Notificacion("Finalizado")
     End Sub
 

@@ -33,7 +33,7 @@ Public Class VersionInfo
 
         ' Any difference from the required installer version, higher or lower, gives NoOK. A
         ' failed comparison (3) does not.
-        If VerificarV(Version.InstallerVersion) And version2 <> "0.0.0.0" Then
+        If VerificarV(grilla.InstallerVersion) And version2 <> "0.0.0.-1" Then
             res = CompVersion(version2, Version.InstallerVersion)
             If res = 1 Or res = 2 Then
                 Return TipoActualizacion.NoOK
@@ -55,7 +55,7 @@ Public Class VersionInfo
             End If
         End If
 
-        If version2 = "0.0.0.0" Then
+        If version2 = "0.0.0.-1" Then
             Return TipoActualizacion.NoOK
         End If
 

@@ -99,8 +99,12 @@ Public Class frmPrincipal
         Dim ini As New ArchivosIni
         Dim s As GestionSistema = SistemaElegido()
         ini.SetSistema = s
-        ini.escribirEnDisco(Datos.Tipos)
-        Mensaje("Iniciando " & s.TipoSistema.ArchivoExe)
+        Try
+            ini.escribirEnDisco(Datos.Tipos)
+            Mensaje("Iniciando " & s.TipoSistema.ArchivoExe)
+        Catch ex As Exception
+            Mensaje("Error: " & ex.Message)
+        End Try
     End Sub
 
 End Class

@@ -49,6 +49,9 @@ Public Class PruebasSistema
         Assert.That(comparar("1.0.0.1", "1.0.0.0", "1.0.0.0"), [Is].EqualTo(TipoActualizacion.NoOK))
         Assert.That(comparar("1.0.0.0", "1.0.1.0", "1.0.0.0"), [Is].EqualTo(TipoActualizacion.ActualizarMin))
         Assert.That(comparar("1.0.0.0", "1.0.0.0", "1.2.0.0"), [Is].EqualTo(TipoActualizacion.InstalerMay))
+        Assert.That(comparar("", "1.0.0.0", "1.0.0.0"), [Is].EqualTo(TipoActualizacion.Ok))
+        IO.File.Delete(IO.Path.Combine(carpeta, "instalador.exe"))
+        Assert.That(comparar("", "1.0.0.0", "1.0.0.0"), [Is].EqualTo(TipoActualizacion.NoOK))
     End Sub
 
 End Class
