@@ -74,8 +74,9 @@ Public Class PruebasVentana
         Abrir(sistema)
         Publicar(entrada, salida, "Boleteria", "")
         IO.File.WriteAllText(IO.Path.Combine(salida, "config.ini"), "[publicado]")
-        IO.File.AppendAllText(IO.Path.Combine(salida, "SisVersion.comnet"), "config.ini" & vbTab & "|" & vbTab & "ini" & vbTab & "|" & vbTab & "11" & vbTab & "|" & vbTab & vbTab & "|" & vbTab & "0" & vbTab & "|" & vbTab & vbTab & "|" & vbTab & vbCrLf &
-            "../fuera.txt" & vbTab & "|" & vbTab & "txt" & vbTab & "|" & vbTab & "5" & vbTab & "|" & vbTab & vbTab & "|" & vbTab & "0" & vbTab & "|" & vbTab & vbTab & "|" & vbTab & vbCrLf)
+        IO.File.AppendAllText(IO.Path.Combine(salida, "SisVersion.comnet"),
+            String.Join(vbTab & "|" & vbTab, "config.ini", "ini", "11", "", "0", "", "") & vbCrLf &
+            String.Join(vbTab & "|" & vbTab, "../fuera.txt", "txt", "5", "", "0", "", "") & vbCrLf)
         IO.File.WriteAllText(IO.Path.Combine(sistema.Path_Sistema, "notas.txt"), "local")
         IO.File.WriteAllText(IO.Path.Combine(sistema.Path_Sistema, "config.ini"), "[local]")
         Using servidor As New Servidor(salida)
