@@ -49,7 +49,6 @@ Public Class FileStructure
             Dim paths() As String = Split(Archivo, DirectorySeparatorChar)
             Dim max, i As Integer
             max = paths.Length
-            i = 0
             Dim p As String = ""
             For i = 0 To max - 2
                 p = p + paths(i) + DirectorySeparatorChar
@@ -65,7 +64,6 @@ Public Class FileStructure
             Dim paths() As String = Split(Archivo, DirectorySeparatorChar)
             Dim max, i As Integer
             max = paths.Length
-            i = 0
             Dim p As String = ""
             For i = 0 To max - 3
                 p = p + paths(i) + DirectorySeparatorChar
@@ -82,7 +80,6 @@ Public Class FileStructure
         Dim ListadoArchivosCopiar As New List(Of String)
         Dim ListadoArchivosPegar As New List(Of String)
         For Each Direccion As String In My.Computer.FileSystem.GetFiles(PathEntrada)
-            Dim p_a As String = Directorio(Direccion)
             Dim Cortado As String = Replace(Direccion, Directorio(Direccion) + DirectorySeparatorChar, "")
 
             ListadoArchivosCopiar.Add(Direccion)
@@ -120,11 +117,11 @@ Public Class FileStructure
         RaiseEvent Notificacion("Archivos copiado... Zipeando ejecutables y bibliotecas")
         Dim CantComprimidos As Integer = 0
         Application.DoEvents()
-        For Each archivos As String In ListadoArchivosPegar
-            If esComprimible(archivos) Then
-                Dim Info As New IO.FileInfo(archivos)
+        For Each archivo As String In ListadoArchivosPegar
+            If esComprimible(archivo) Then
+                Dim Info As New IO.FileInfo(archivo)
                 ZipearArchivo.ComprimirArchivo(Info)
-                IO.File.Delete(archivos)
+                IO.File.Delete(archivo)
                 CantComprimidos += 1
                 RaiseEvent Notificacion(CantComprimidos & " Archivo/s zipeados")
                 Application.DoEvents()
@@ -136,8 +133,8 @@ Public Class FileStructure
     Public Sub BorrarArchivos_RutaActualizacion(ByVal path As String)
         Dim infoArchivo As InfoArchivo
         For Each Direccion As String In My.Computer.FileSystem.GetFiles(path)
-            Dim p_a As String = Directorio(Direccion)
-            Dim archivo As String = Replace(Direccion, p_a + DirectorySeparatorChar, "")
+            Dim carpeta As String = Directorio(Direccion)
+            Dim archivo As String = Replace(Direccion, carpeta + DirectorySeparatorChar, "")
             Dim info As New IO.FileInfo(Direccion)
             Dim volumen As Long = info.Length
             infoArchivo = New InfoArchivo
@@ -159,8 +156,8 @@ Public Class FileStructure
         Dim infoArchivo As InfoArchivo
         RaiseEvent Notificacion("Creando lista de archivo para la salida")
         For Each Direccion As String In My.Computer.FileSystem.GetFiles(PathSalida)
-            Dim p_a As String = Directorio(Direccion)
-            Dim archivo As String = Replace(Direccion, p_a + DirectorySeparatorChar, "")
+            Dim carpeta As String = Directorio(Direccion)
+            Dim archivo As String = Replace(Direccion, carpeta + DirectorySeparatorChar, "")
             Dim info As New System.IO.FileInfo(Direccion)
             Dim volumen As Long = info.Length
             infoArchivo = New InfoArchivo
@@ -193,8 +190,7 @@ Public Class FileStructure
                 infoArchivo.comprimido = 0
             End If
             If infoArchivo.comprimido = 1 Then
-                Dim archivosincomprimir As String = infoArchivo.nombre
-                Dim archivoDesc As String = Replace(archivosincomprimir, ".gz", "").ToString
+                Dim archivoDesc As String = Replace(infoArchivo.nombre, ".gz", "")
                 Dim InfoComp As New IO.FileInfo(DirectorioAnt(Direccion) + "\" + archivoDesc)
                 Dim volumenDesc As Long = InfoComp.Length
                 infoArchivo.nombreDesc = archivoDesc
@@ -266,7 +262,7 @@ Public Class FileStructure
 
     End Function
     Private Function esComprimible(ByVal Archivo As String) As Boolean
-        Dim Ext As Object = Extension(Archivo)
+        Dim Ext As String = Extension(Archivo)
         If Ext = "exe" Then
             Return True
         ElseIf Ext = "dll" Then
@@ -274,12 +270,9 @@ Public Class FileStructure
         End If
         Return False
     End Function
-    Public Function Extension(ByVal Archivo As String) As Object
+    Public Function Extension(ByVal Archivo As String) As String
         Dim partes As String() = Split(Archivo, ".")
-        Dim cant As Integer
-        cant = partes.Length
-        Dim pairPpal As String = partes(cant - 1)
-        Return LCase(pairPpal)
+        Return LCase(partes(partes.Length - 1))
     End Function
 
     Public Function LeerTitulo(ByVal linea As String) As String
