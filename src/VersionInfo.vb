@@ -6,9 +6,8 @@ Public Class VersionInfo
                                       ByVal InstallerName As String, _
                                       ByVal ApplicationName As String, ByVal Version As ArchivStructures.Versiones) As ArchivStructures.TipoActualizacion
         Dim res As Integer
-        Dim version2 As String
         Dim grilla As New ArchivStructures.Versiones
-        version2 = GetInstallerVersion(ApplicationPath, InstallerName)
+        Dim versionInstalador As String = GetInstallerVersion(ApplicationPath, InstallerName)
 
         If Version.MinVersion = "" Then
             grilla.MinVersion = "Ok"
@@ -33,8 +32,8 @@ Public Class VersionInfo
 
         ' Any difference from the required installer version, higher or lower, gives NoOK. A
         ' failed comparison (3) does not.
-        If VerificarV(grilla.InstallerVersion) And version2 <> "0.0.0.-1" Then
-            res = CompVersion(version2, Version.InstallerVersion)
+        If VerificarV(grilla.InstallerVersion) And versionInstalador <> "0.0.0.-1" Then
+            res = CompVersion(versionInstalador, Version.InstallerVersion)
             If res = 1 Or res = 2 Then
                 Return TipoActualizacion.NoOK
             End If
@@ -43,19 +42,18 @@ Public Class VersionInfo
         ' Runs only when MinVersion is not empty. The minimum is tested first, so an application
         ' below it reports ActualizarMin rather than InstalerMay.
         If VerificarV(grilla.MinVersion) Then
-            Dim version3 As String = ""
-            version3 = GetInstallerVersion(ApplicationPath, ApplicationName)
-            res = CompVersion(version3, Version.MinVersion)
+            Dim versionAplicacion As String = GetInstallerVersion(ApplicationPath, ApplicationName)
+            res = CompVersion(versionAplicacion, Version.MinVersion)
             If res = 1 Then
                 Return TipoActualizacion.ActualizarMin
             End If
-            res = CompVersion(version3, Version.VersionActual)
+            res = CompVersion(versionAplicacion, Version.VersionActual)
             If res = 1 Or res = 2 Then
                 Return TipoActualizacion.InstalerMay
             End If
         End If
 
-        If version2 = "0.0.0.-1" Then
+        If versionInstalador = "0.0.0.-1" Then
             Return TipoActualizacion.NoOK
         End If
 
