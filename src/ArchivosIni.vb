@@ -22,10 +22,6 @@ Public Class ArchivosIni
         If Sistema.ID <= 0 Then
             Exit Sub
         End If
-        Dim Filename As String
-
-        Filename = Sistema.Path_Sistema
-
 
 
         SetIni(tipos)
@@ -92,7 +88,7 @@ Public Class ArchivosIni
             Dim i As Integer
             Contenido = ""
             For i = 0 To 99
-                If Len(Array(i)) > 0 Then Contenido = Contenido & Array(i) & Chr(13) & Chr(10)
+                If Len(Array(i)) > 0 Then Contenido = Contenido & Array(i) & vbCrLf
             Next
 
             ' The file is overwritten and closed before the program starts, so the program reads
