@@ -1,7 +1,7 @@
 Namespace Global.CmDownloader
 
     ''' <summary>
-    ''' Downloads WebDescarga into Folio\ArchivoDescarga without blocking the caller, and tells by its
+    ''' Downloads WebDescarga into Carpeta\ArchivoDescarga without blocking the caller, and tells by its
     ''' events how it goes. The file is written beside it as NAME.parcial and takes its place only once
     ''' whole, so a failed download leaves the file that was there.
     ''' </summary>
@@ -19,7 +19,7 @@ Namespace Global.CmDownloader
         Public Event ErrorDescarga(ByVal sender As Object, ByVal e As ComponentModel.AsyncCompletedEventArgs)
 
         Public ArchivoDescarga As String
-        Public Folio As String
+        Public Carpeta As String
         Public WebDescarga As String
         Private Resultado As ResultadoDescarga = ResultadoDescarga.SinDescarga
         Private Destino As String
@@ -32,7 +32,7 @@ Namespace Global.CmDownloader
         End Property
 
         Public Sub IniciarDescarga(ByVal id As Integer)
-            Destino = IO.Path.Combine(Folio, ArchivoDescarga)
+            Destino = IO.Path.Combine(Carpeta, ArchivoDescarga)
             Cliente = New Net.WebClient
             Cliente.DownloadFileAsync(New Uri(WebDescarga), Destino & ".parcial", id)
         End Sub

@@ -365,7 +365,7 @@ Public Class FileStructure
             End If
             ID_Archivo_descarga = id_descarga
             Descargas.ArchivoDescarga = archivo.nombre
-            Descargas.Folio = path
+            Descargas.Carpeta = path
             Descargas.WebDescarga = origen + "/" + archivo.nombre
             Descargas.IniciarDescarga(id_descarga)
             Return True
